@@ -14,11 +14,9 @@ Imports ESRI.ArcGIS.Carto
 Imports System.Diagnostics
 
 ''' <summary>
-''' The Guid attribute repeats ClassId, and both must stay equal.
+''' ComClass gives the class its COM identity, ClassId.
 ''' </summary>
 <ComClass(AddLayerCommand.ClassId, AddLayerCommand.InterfaceId, AddLayerCommand.EventsId), _
-Guid("1220bed4-185e-44eb-900f-3476729c1412"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("GPSLayer.AddLayerCommand")> _
 Public NotInheritable Class AddLayerCommand
 	Inherits BaseCommand

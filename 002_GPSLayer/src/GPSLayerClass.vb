@@ -193,6 +193,7 @@ Public Class GPSLayerClass
                 If (Not m_pDisplay Is Nothing) Then
                     m_pGPSForm.SetDisplay(m_pDisplay)
                 End If
+                m_pGPSForm.SetSpatialRef(m_pSR)
                 m_pGPSForm.Show()
             Else
                 ' The form is shut down and released on hide, so the next Visible = True always
@@ -243,7 +244,7 @@ Public Class GPSLayerClass
             m_pDocMarkerSymbol = pUserSymbol
         End If
 
-        Marshal.ReleaseComObject(Stream)
+        If Marshal.IsComObject(Stream) Then Marshal.ReleaseComObject(Stream)
 
     End Sub
 
@@ -262,7 +263,7 @@ Public Class GPSLayerClass
 
         End Try
 
-        Marshal.ReleaseComObject(Stream)
+        If Marshal.IsComObject(Stream) Then Marshal.ReleaseComObject(Stream)
     End Sub
 
 #End Region
