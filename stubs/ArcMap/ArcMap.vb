@@ -228,7 +228,7 @@ Public Class MainWindow
         Controls.Add(ToolBar)
         AddHandler Contents.ItemCheck, AddressOf Contents_ItemCheck
         Display = New ScreenDisplay(pBounds, 800, Sub(d) ArcMap.MxDocument.Map.Draw(d))
-        Dim sFolder As String = Path.GetDirectoryName(GetType(MainWindow).Assembly.Location)
+        Dim sFolder As String = AppDomain.CurrentDomain.BaseDirectory
         LoadAddIn(Assembly.LoadFrom(Path.Combine(sFolder, "AddGPSLayer.dll")))
         RegisterCommands(Assembly.LoadFrom(Path.Combine(sFolder, "GPSLayer.dll")))
         ToolBar.Items.Add("Save", Nothing, Sub() ChooseFile(New SaveFileDialog(), AddressOf ArcMap.MxDocument.Save))

@@ -126,9 +126,18 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        ''' <summary>A port that isn't there throws, as a missing COM port does.</summary>
+        <DllImport("libc")>
+        Private Shared Function tcflush(ByVal fd As Integer, ByVal queue As Integer) As Integer
+        End Function
+
+        ''' <summary>
+        ''' A port that isn't there throws, as a missing COM port does. Input that came before the port
+        ''' was opened is dropped (TCIFLUSH), as a serial driver does on open.
+        ''' </summary>
         Private Function OpenPort() As StreamReader
-            Return New StreamReader(New FileStream("COM" & CommPort, FileMode.Open, FileAccess.Read), Text.Encoding.ASCII)
+            Dim pPort As New FileStream("COM" & CommPort, FileMode.Open, FileAccess.Read)
+            tcflush(CInt(pPort.SafeFileHandle.DangerousGetHandle()), 0)
+            Return New StreamReader(pPort, Text.Encoding.ASCII)
         End Function
 
         ''' <summary>
