@@ -41,13 +41,19 @@ Public MustInherit Class Harness
         Return Application.OpenForms.OfType(Of GPSLayer.GPSControllerForm)().Single()
     End Function
 
-    ''' <summary>Starts the receiver stand-in on sPort, sending these NMEA sentences (checksums added) as its track.</summary>
-    Protected Sub StartReceiver(ByVal sPort As String, ByVal ParamArray sentences() As String)
-        File.WriteAllLines(sPort & ".nmea", sentences.Select(AddressOf Sentence))
-        Dim sReceiver As String = Path.Combine(Path.GetDirectoryName(GetType(Harness).Assembly.Location), "gps-receiver")
+    ''' <summary>Starts the receiver stand-in on sPort, sending these fixes as its track.</summary>
+    Protected Sub StartReceiver(ByVal sPort As String, ByVal ParamArray fixes As String()())
+        File.WriteAllLines(sPort & ".nmea", fixes.SelectMany(Function(f) f).Select(AddressOf Sentence))
+        Dim sReceiver As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "gps-receiver")
         m_pReceivers.Add(Process.Start(New ProcessStartInfo("bash", sReceiver & " " & sPort & " " & sPort & ".nmea") With {.UseShellExecute = False}))
         Assert.True(WaitFor(Function() File.Exists(sPort)))
     End Sub
+
+    ''' <summary>A fix: GSA (PDOP 1.8), GSV (9 satellites in view), then GGA with 7 in use, which ends it.</summary>
+    Protected Shared Function Fix(ByVal sTime As String, ByVal sLatitude As String, ByVal sLongitude As String, Optional ByVal iQuality As Integer = 1) As String()
+        Return {"GPGSA,A,3,04,05,09,12,24,,,,,,,,1.8,1.0,1.5", "GPGSV,3,1,09,04,40,083,46",
+                "GPGGA," & sTime & "," & sLatitude & "," & sLongitude & "," & iQuality & ",07,1.0,545.4,M,46.9,M,,"}
+    End Function
 
     Protected Shared Function Sentence(ByVal sBody As String) As String
         Return "$" & sBody & "*" & sBody.Aggregate(0, Function(sum, c) sum Xor AscW(c)).ToString("X2")
@@ -70,6 +76,7 @@ Public MustInherit Class Harness
     ''' </summary>
     Protected Shared Function Messages(ByVal pAction As Action, Optional ByVal pDialog As Action(Of Form) = Nothing) As List(Of String)
         Dim pTexts As New List(Of String), pAnswered As New List(Of Form)
+        Dim pFailure As Exception = Nothing
         Dim pTimer As New Windows.Forms.Timer With {.Interval = 150}
         AddHandler pTimer.Tick,
             Sub()
@@ -80,7 +87,12 @@ Public MustInherit Class Harness
                         pTexts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                         f.Close()
                     ElseIf pDialog IsNot Nothing Then
-                        pDialog(f)
+                        Try
+                            pDialog(f)
+                        Catch ex As Exception
+                            pFailure = ex
+                            f.Close()
+                        End Try
                     End If
                 Next
             End Sub
@@ -90,6 +102,7 @@ Public MustInherit Class Harness
         Finally
             pTimer.Stop()
         End Try
+        If pFailure IsNot Nothing Then Throw pFailure
         Return pTexts
     End Function
 
