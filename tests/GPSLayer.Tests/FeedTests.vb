@@ -47,6 +47,13 @@ Public Class FeedTests
         Assert.Equal({"0", "0", "N/A", "N/A", "N/A"}, {pForm.lblLat.Text, pForm.lblLon.Text, pForm.lblStatus.Text, pForm.lblPDOP.Text, pForm.lblSatCount.Text})
         Assert.True(pForm.btnStart.Enabled)
         Assert.False(pForm.btnStop.Enabled)
+
+        pForm.btnStart.PerformClick()
+        Assert.True(WaitFor(Function() Output.ToString().Contains("DrawPoint")))
+        pForm.Close()
+        Dim iOutput As Integer = Output.ToString().Length
+        WaitFor(Function() False, 1.5)
+        Assert.DoesNotContain("DrawPoint", Output.ToString().Substring(iOutput))
     End Sub
 
     <Fact>
