@@ -224,6 +224,8 @@ Public Class MainWindow
     Public Sub New(ByVal pBounds As IEnvelope)
         Text = "ArcMap"
         ClientSize = New Drawing.Size(400, 300)
+        StartPosition = FormStartPosition.Manual
+        Location = New Drawing.Point(320, 0)
         Controls.Add(Contents)
         Controls.Add(ToolBar)
         AddHandler Contents.ItemCheck, AddressOf Contents_ItemCheck
