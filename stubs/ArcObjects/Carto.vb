@@ -223,7 +223,7 @@ Namespace ESRI.ArcGIS.Carto
 
         ''' <summary>Reads one sentence into the latest fix; True when it was a GGA.</summary>
         Private Function ReadSentence(ByVal sLine As String) As Boolean
-            If Not IsValidSentence(sLine.Trim()) Then Return False
+            If Not IsValidSentence(sLine) Then Return False
             Dim f() As String = sLine.Substring(1, sLine.LastIndexOf("*"c) - 1).Split(","c)
             SyncLock Me
                 Select Case f(0).Substring(2)

@@ -102,9 +102,6 @@ Namespace ESRI.ArcGIS.Display
             End Get
         End Property
 
-        ''' <summary>The last point drawn.</summary>
-        Public ReadOnly Property LastPoint As IPoint
-
         Public Sub StartDrawing(ByVal hDC As Integer, ByVal cacheID As Short) Implements IScreenDisplay.StartDrawing
             m_pSymbol = Nothing
         End Sub
@@ -114,11 +111,11 @@ Namespace ESRI.ArcGIS.Display
         End Sub
 
         Public Sub DrawPoint(ByVal Point As IGeometry) Implements IScreenDisplay.DrawPoint
-            _LastPoint = CType(Point, IPoint)
+            Dim pPoint As IPoint = CType(Point, IPoint)
             Dim pSymbol As ICharacterMarkerSymbol = CType(m_pSymbol, ICharacterMarkerSymbol)
             Dim pColor As IRgbColor = CType(pSymbol.Color, IRgbColor)
             Console.WriteLine(String.Format(CultureInfo.InvariantCulture, "DrawPoint {0:F6} {1:F6} {2} {3} {4}pt RGB({5},{6},{7})",
-                _LastPoint.X, _LastPoint.Y, pSymbol.Font.Name, pSymbol.CharacterIndex, pSymbol.Size, pColor.Red, pColor.Green, pColor.Blue))
+                pPoint.X, pPoint.Y, pSymbol.Font.Name, pSymbol.CharacterIndex, pSymbol.Size, pColor.Red, pColor.Green, pColor.Blue))
         End Sub
 
         Public Sub FinishDrawing() Implements IScreenDisplay.FinishDrawing
