@@ -127,7 +127,7 @@ Public Class GPSControllerForm
         Dim port As String
 
         ' Both buttons stay off during the scan so Start or a second scan cannot run alongside it.
-        ' The first port that answers wins.
+        ' Afterwards Start comes back only when no feed is running. The first port that answers wins.
         btnDetect.Enabled = False
         btnStart.Enabled = False
         bFound = False
@@ -138,23 +138,24 @@ Public Class GPSControllerForm
                 ' Setting Text on a drop-down list selects the matching item.
                 cbComPort.Text = port
                 btnDetect.Enabled = True
-                btnStart.Enabled = True
+                btnStart.Enabled = m_GPSFeed Is Nothing
                 Exit Sub
             End If
         Next port
         MsgBox("GPS port not found.", MsgBoxStyle.Exclamation)
         btnDetect.Enabled = True
-        btnStart.Enabled = True
+        btnStart.Enabled = m_GPSFeed Is Nothing
     End Sub
 
     Private Sub btnSymbol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSymbol.Click
-        Dim frmSymbol As New SymbolForm
+        Using frmSymbol As New SymbolForm
 
-        ' Any result other than OK keeps the current symbol.
-        If frmSymbol.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+            ' Any result other than OK keeps the current symbol.
+            If frmSymbol.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 
-        m_pMapSymbol = frmSymbol.MarkerSymbol
-        m_pLayer.SetSymbol(m_pMapSymbol)
+            m_pMapSymbol = frmSymbol.MarkerSymbol
+            m_pLayer.SetSymbol(m_pMapSymbol)
+        End Using
     End Sub
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
@@ -260,7 +261,8 @@ Public Class GPSControllerForm
 
         'Draw the current point
         DrawGPSPoint(dLon, dLat)
-        m_bEnabled = True
+        ' Stays closed when Stop or closing the window shut the feed down during the drawing.
+        m_bEnabled = Not m_GPSFeed Is Nothing
     End Sub
 
     Private Function GetGPSData() As IPropertySet
@@ -373,8 +375,9 @@ Public Class GPSControllerForm
         pPt.Project(m_pSR)
 
         'set the previous point's geometry, if available and new point
-        If m_pMapPoint IsNot Nothing Then
-            ' Kept so the old marker can be erased before the new one is drawn.
+        If m_pMapPoint IsNot Nothing AndAlso m_pPrevPoint Is Nothing Then
+            ' Kept so the old marker can be erased before the new one is drawn. A point still kept
+            ' is the last one drawn: the points after it fell outside the view and were not drawn.
             m_pPrevPoint = m_pMapPoint
         End If
         m_pMapPoint = pPt
@@ -427,6 +430,8 @@ Public Class GPSControllerForm
                 ' Lets the invalidated area repaint before the new marker is drawn, so the repaint
                 ' does not cover it.
                 Application.DoEvents()
+                ' Stop, or closing the window, during DoEvents has cleared the point: nothing to draw.
+                If m_pMapPoint Is Nothing Then Exit Sub
             End If
 
             With m_pSD

@@ -86,8 +86,10 @@ Public Class SymbolForm
         Try
             ' Pull a marker symbol from what was returned
             Dim item As IStyleGalleryItem = AxSymbolControl1.GetStyleClass(AxSymbolControl1.StyleClass).GetSelectedItem
-            ' A non-marker item returns early and keeps the previous MarkerSymbol.
+            ' A non-marker item returns early and keeps the previous MarkerSymbol; Select stays off
+            ' while there is none.
             If Not TypeOf item.Item Is IMarkerSymbol Then
+                btnSelect.Enabled = Not MarkerSymbol Is Nothing
                 MsgBox("Not a marker symbol.")
                 Return
             End If

@@ -43,6 +43,8 @@ Public Class FeedTests
         Assert.False(pForm.btnStart.Enabled)
         Assert.True(pForm.btnStop.Enabled)
         Assert.True(WaitFor(Function() pForm.lblStatus.Text = "12:00:00; Valid"))
+        Messages(Sub() pForm.btnDetect.PerformClick())
+        Assert.False(pForm.btnStart.Enabled)
         pForm.btnStop.PerformClick()
         Assert.Equal({"0", "0", "N/A", "N/A", "N/A"}, {pForm.lblLat.Text, pForm.lblLon.Text, pForm.lblStatus.Text, pForm.lblPDOP.Text, pForm.lblSatCount.Text})
         Assert.True(pForm.btnStart.Enabled)
