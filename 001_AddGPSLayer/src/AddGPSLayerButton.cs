@@ -16,7 +16,6 @@ namespace AddGPSLayer
         protected override void OnClick()
         {
             ESRI.ArcGIS.ArcMapUI.IMxDocument document = My.ArcMap.Document;
-            GPSLayer.GPSLayerClass gPSLayer = null;
             ESRI.ArcGIS.Carto.IMap focusMap = document.FocusMap;
             ESRI.ArcGIS.Carto.IEnumLayer enumLayer = focusMap.Layers[null, true];
             // Reset puts the enumerator before the first layer so Next starts from the top.
@@ -32,8 +31,7 @@ namespace AddGPSLayer
                 }
                 layer = enumLayer.Next();
             }
-            gPSLayer = new GPSLayer.GPSLayerClass();
-            focusMap.AddLayer(gPSLayer);
+            focusMap.AddLayer(new GPSLayer.GPSLayerClass());
         }
 
         protected override void OnUpdate()

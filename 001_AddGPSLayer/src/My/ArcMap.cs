@@ -13,7 +13,7 @@ namespace AddGPSLayer.My
             {
                 // The application is looked up once from the add-in hooks and cached; it stays
                 // null until a hook implementing IMxApplication has been registered.
-                if ((s_app == null))
+                if (s_app == null)
                 {
                     s_app = global::AddGPSLayer.My.Internal.AddInStartupObject.GetHook<ESRI.ArcGIS.ArcMapUI.IMxApplication>() as ESRI.ArcGIS.Framework.IApplication;
                 }
@@ -27,7 +27,7 @@ namespace AddGPSLayer.My
             {
                 // Returns null when no application hook is available, so callers must check before
                 // use.
-                if ((Application != null))
+                if (Application != null)
                 {
                     return Application.Document as ESRI.ArcGIS.ArcMapUI.IMxDocument;
                 }

@@ -11,21 +11,19 @@ namespace AddGPSLayer.My.Internal
         [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Advanced)]
         protected override bool Initialize(object hook)
         {
-            bool flag;
             if (_sAddInHostManager == null)
             {
                 _sAddInHostManager = this;
                 m_addinHooks = new List<object>();
                 m_addinHooks.Add(hook);
-                flag = true;
+                return true;
             }
             else
             {
                 if (!_sAddInHostManager.m_addinHooks.Contains(hook))
                     _sAddInHostManager.m_addinHooks.Add(hook);
-                flag = false;
+                return false;
             }
-            return flag;
         }
 
         [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Advanced)]
@@ -43,17 +41,15 @@ namespace AddGPSLayer.My.Internal
         [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Advanced)]
         internal static T GetHook<T>() where T : class
         {
-            T flag;
             // Returns the first registered hook assignable to T, or null when no instance is
             // initialized or no hook matches.
             if (_sAddInHostManager != null)
             {
                 foreach (object objHook in _sAddInHostManager.m_addinHooks)
                 {
-                    if ((objHook is T))
+                    if (objHook is T)
                     {
-                        flag = (T)objHook;
-                        return flag;
+                        return (T)objHook;
                     }
                 }
             }
