@@ -124,8 +124,7 @@ Public NotInheritable Class AddLayerCommand
 
         ' Reached only when the walk found no IGPSLayer, so this command never adds a second GPS
         ' layer to the focus map.
-        Dim pLayer2 As New GPSLayerClass
-        pMap.AddLayer(pLayer2)
+        pMap.AddLayer(New GPSLayerClass)
     End Sub
 
 End Class

@@ -101,7 +101,7 @@ Public Class GPSControllerForm
 #End Region
 
 #Region "Form Controls Subs/Functions"
-    Private Sub GPSConfigForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub GPSControllerForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'load combo box with COM port names and select the first item
         m_dPtSize = 22#
         cbComPort.Items.Clear()
@@ -271,7 +271,7 @@ Public Class GPSControllerForm
         Dim pPropSet As IPropertySet
         Dim pRTF As IRealTimeFeed
 
-        Dim bSuccess, bValid As Boolean
+        Dim bValid As Boolean
         Dim dLat, dLon As Double
         Dim pDOP As esriGpsDOPInfo
         Dim pPosition As esriGpsPositionInfo
@@ -485,7 +485,7 @@ Public Class GPSControllerForm
         Dim pDT As IDisplayTransformation
         Dim pScreen As IScreenDisplay
         Dim pGeom As IGeometry
-        Dim dMapPtSize, dPixelExtent, dSymWidth, dRefScale, dScaleRatio, dx, dy As Double
+        Dim dMapPtSize, dPixelExtent, dRefScale, dScaleRatio, dx, dy As Double
 
         pGeom = pPoint
         ' An empty point has no location to repaint.

@@ -234,14 +234,14 @@ Public Class GPSLayerClass
     ''' read fails or returns Nothing, the earlier document symbol is kept.
     ''' </summary>
     Public Sub Load(ByVal Stream As IVariantStream) Implements IPersistVariant.Load
-        Dim pUserSymbol As IMarkerSymbol = Nothing
+        Dim pDocSymbol As IMarkerSymbol = Nothing
         Try
-            pUserSymbol = Stream.Read()
+            pDocSymbol = Stream.Read()
         Catch ex As Exception
-            pUserSymbol = Nothing
+            pDocSymbol = Nothing
         End Try
-        If Not pUserSymbol Is Nothing Then
-            m_pDocMarkerSymbol = pUserSymbol
+        If Not pDocSymbol Is Nothing Then
+            m_pDocMarkerSymbol = pDocSymbol
         End If
 
         If Marshal.IsComObject(Stream) Then Marshal.ReleaseComObject(Stream)
