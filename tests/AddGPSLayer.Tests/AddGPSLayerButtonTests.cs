@@ -8,7 +8,7 @@ using Xunit;
 
 namespace AddGPSLayer.Tests
 {
-    /// <summary>Job 1: the add-in's button, loaded and clicked as the ArcMap stand-in does.</summary>
+    /// <summary>The add-in's button, loaded and clicked as the ArcMap stand-in does.</summary>
     public class AddGPSLayerButtonTests
     {
         /// <summary>Clicks the add-in's button, closing each message box it opens; gives their texts.</summary>

@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports ESRI.ArcGIS.Display
 
-''' <summary>Job 9: each fix drawn on the map, the previous marker erased, Pan To Point.</summary>
+''' <summary>Each fix drawn on the map, the previous marker erased, Pan To Point.</summary>
 Public Class DrawTests
     Inherits Harness
 

@@ -1,4 +1,4 @@
-''' <summary>Jobs 5-8: the controller window's port list, Detect, Start and Stop, and the readings.</summary>
+''' <summary>The controller window's port list, Detect, Start and Stop, and the readings.</summary>
 Public Class FeedTests
     Inherits Harness
 

@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Framework
 Imports GPSLayer
 Imports Microsoft.Win32
 
-''' <summary>Jobs 2-4: the command that adds the GPS layer, its registration, and the layer in the map.</summary>
+''' <summary>The command that adds the GPS layer, its registration, and the layer in the map.</summary>
 Public Class LayerTests
     Inherits Harness
 

@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.esriSystem
 Imports GPSLayer
 
-''' <summary>Jobs 10-12: choosing the marker, and keeping it in the user settings and the map document.</summary>
+''' <summary>Choosing the marker, and keeping it in the user settings and the map document.</summary>
 Public Class SymbolTests
     Inherits Harness
 
